@@ -100,6 +100,7 @@ Partial Public Class XRechnung
         ErrorXRZUGFeRDExtract = 104 ' Fehler beim Extrahieren
         ErrorXRZUGFeRDCreateXmlFile = 105 ' Interner Fehler (Falsche Xml-Erstellung)
         ErrorXRZUGFeRDWarningXmlFormat = 106 ' Warning
+        ErrorUnknown = 999 ' Unerwarteter Fehler (Text in ErrText)
     End Enum
 
     ''' <summary>
@@ -122,6 +123,14 @@ Partial Public Class XRechnung
     Public Enum XRXmlFormat
         UBL = 0
         CII = 1
+    End Enum
+
+    ''' <summary>
+    ''' Values for SetProperty("VATRule"), as the VATRule setter reads them.
+    ''' </summary>
+    Public Enum XRVATRules
+        isVATsmallBusiness = 1 ' Kleinunternehmer nach § 19 UStG (E)
+        isVATnotApplicable = 2 ' Innergemeinschaftliche Lieferung (K)
     End Enum
 
 

@@ -482,6 +482,10 @@ Partial Public Class XRechnung
         Return bResult
     End Function
 
+    Private Function ReadXml_CII(ByVal sXmlBuffer As String, ByVal InvType As String, Optional ByVal ExtractAttachments As Boolean = False, Optional ByVal AttachPath As String = "") As Boolean
+        Return False ' PLACEHOLDER
+    End Function
+
     ''' <summary>
     ''' True only if AttachPath &amp; sFileName resolves inside the folder of sBasePath. File names
     ''' that climb out with ".." or are rooted elsewhere return False, and so do paths GetFullPath

@@ -6,6 +6,24 @@ Module Module1
     Public StartPath As String
     Private m_LastDir As String
 
+    Public Sub Main(ByVal args() As String)
+
+        Application.EnableVisualStyles()
+        DoInit()
+
+        Select Case If(args.Length > 0, LCase(args(0)), "")
+            Case "zugferd"
+                Application.Run(New frmZUGFeRD)
+            Case "check"
+                Application.Run(New frmCheckZUGFeRD)
+            Case "show"
+                ShowXRechnung(If(args.Length > 1, args(1), ""))
+            Case Else
+                Application.Run(New frmXRCreate)
+        End Select
+
+    End Sub
+
     Public Sub DoInit()
 
         Dim sInit As String
@@ -107,7 +125,7 @@ Module Module1
         m_LastDir = Left(sFile, InStrRev(sFile, "\"))
 
         x = New norteRex.XRechnung
-        If x.ShowXRechnung(sFile, sHtmlFile) Then
+        If x.ShowXRechnung(sFile, sHtmlFile, "", True) Then
             Process.Start(sHtmlFile)
 
         Else

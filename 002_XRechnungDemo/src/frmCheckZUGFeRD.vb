@@ -12,7 +12,7 @@ Public Class frmCheckZUGFeRD
                 Dim msg As String = "Bei der PDF-Datei handelt es sich um eine ZUGFeRD-Datei mit eingebetteter XRechnung."
                 ' A True result does not mean the XML is valid; ErrCode still flags XML that
                 ' breaks the CII syntax.
-                If .ErrCode = norteRex.XRechnung.XRErrCode.ZUGFeRD_InvalidXML Then msg &= vbNewLine & "Allerdings entspricht die XRechnung nicht der CII-Syntax."
+                If .ErrCode = norteRex.XRechnung.XRErrCode.ErrorXRZUGFeRDWarningXmlFormat Then msg &= vbNewLine & "Allerdings entspricht die XRechnung nicht der CII-Syntax."
                 MsgBox(msg, MsgBoxStyle.Information)
                 ' An empty XML path means nothing was saved, so there is nothing to show.
                 If Len(xmlFile) > 0 Then

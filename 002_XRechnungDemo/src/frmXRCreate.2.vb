@@ -1,9 +1,9 @@
-Imports sev.XRechnung
+Imports norteRex.XRechnung
 
 Partial Public Class frmXRCreate
     Inherits System.Windows.Forms.Form
 
-    Private Sub frmXRCreate_Load(sender As Object, e As System.EventArgs)
+    Private Sub frmXRCreate_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
 
         ' ### Handling wegen Designänderungen
 

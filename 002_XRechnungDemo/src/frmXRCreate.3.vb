@@ -328,7 +328,7 @@ Partial Public Class frmXRCreate
                 With InvoiceData
                     .InvNo = txtRechData_0.Text
                     .InvDate = txtRechData_1.Text
-                    .InvType = norteRex.XRechnung.XRInvoiceType.isDefInvoice
+                    .InvType = norteRex.XRechnung.XRInvoiceType.Rechnung
                     .CurrencyCode = "EUR"
                     .PaymentDate = txtRechData_7.Text
                     .DeliveryDate = txtRechData_2.Text
