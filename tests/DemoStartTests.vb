@@ -1,21 +1,45 @@
 Public Class DemoStartTests
 
+    Private Shared Function Box(f As Form, name As String) As Control
+        Return f.Controls.Find(name, True)(0)
+    End Function
+
     <Fact>
     Public Sub StartShowsLicenceThenSampleInvoiceWithTotals()
-        Dim net = "", tax = "", gross = ""
+        Dim sums As String() = Nothing
         Dialogs.Run(Sub()
                         XRechnung.Demo.Module1.DoInit()
                         Using f As New XRechnung.Demo.frmXRCreate
                             f.Show()
                             Application.DoEvents()
-                            net = f.Controls.Find("txtSumme_0", True)(0).Text
-                            tax = f.Controls.Find("txtSumme_1", True)(0).Text
-                            gross = f.Controls.Find("txtSumme_2", True)(0).Text
+                            sums = {Box(f, "txtSumme_0").Text, Box(f, "txtSumme_1").Text, Box(f, "txtSumme_2").Text}
                         End Using
                     End Sub)
         Assert.Contains(Dialogs.Seen, Function(s) s.Contains("Unregistrierte Testversion"))
         Assert.True(Directory.Exists(Path.Combine(XRechnung.Demo.Module1.StartPath, "data")))
-        Assert.Equal({"188,32", "35,78", "224,10"}, {net, tax, gross})
+        Assert.Equal({"188,32", "35,78", "224,10"}, sums)
+    End Sub
+
+    <Fact>
+    Public Sub LeavingPriceRecomputesLineSumsAndUpdateRecomputesTotals()
+        Dim line = "", sums As String() = Nothing
+        Dialogs.Run(Sub()
+                        XRechnung.Demo.Module1.DoInit()
+                        Using f As New XRechnung.Demo.frmXRCreate
+                            f.Show()
+                            Application.DoEvents()
+                            Box(f, "txtPreis_0").Focus()
+                            Box(f, "txtPreis_0").Text = "100"
+                            Box(f, "txtMenge_0").Focus()
+                            Application.DoEvents()
+                            line = Box(f, "lblSum_2").Text
+                            CType(Box(f, "Button5"), Button).PerformClick()
+                            sums = {Box(f, "txtSumme_0").Text, Box(f, "txtSumme_1").Text, Box(f, "txtSumme_2").Text}
+                        End Using
+                    End Sub)
+        Assert.Equal("100,00", line)
+        ' 10 % "*" allowance: net 90,00, 19 % tax 17,10.
+        Assert.Equal({"90,00", "17,10", "107,10"}, sums)
     End Sub
 
 End Class
