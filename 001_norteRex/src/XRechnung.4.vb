@@ -482,8 +482,334 @@ Partial Public Class XRechnung
         Return bResult
     End Function
 
+    ''' <summary>
+    ''' Fills the invoice model from a UN/CEFACT CII document held as text, the counterpart of
+    ''' CreateXml_CII. InvType is not used: CII names the type only in its TypeCode. Because
+    ''' xmlGetValue and xmlExtractBlock return the first match, every field is read inside its own
+    ''' block: the document header, the header agreement, delivery and settlement blocks (the line
+    ''' items come before them) and each line item. When ExtractAttachments is set, embedded files
+    ''' are written under AttachPath as in ReadXml_UBL. The result is always True.
+    ''' </summary>
     Private Function ReadXml_CII(ByVal sXmlBuffer As String, ByVal InvType As String, Optional ByVal ExtractAttachments As Boolean = False, Optional ByVal AttachPath As String = "") As Boolean
-        Return False ' PLACEHOLDER
+        Dim bResult As Boolean = True
+        Dim xBuffer As String
+        Dim xBlock As String
+        Dim xAgreement As String
+        Dim xPos As Integer
+        Dim i As Integer
+        Dim xAttach As Attachment
+
+        'read general invoice data from the document header
+        xBuffer = xmlExtractBlock(sXmlBuffer, "rsm:ExchangedDocument", True)
+        xRechData.InvNo = xmlGetValue(xBuffer, "ram:ID", "")
+        xRechData.InvType = CType(CInt(Val(xmlGetValue(xBuffer, "ram:TypeCode", ""))), XRInvoiceType)
+        xRechData.InvDate = xmlGetDate(xmlGetValue(xmlExtractBlock(xBuffer, "ram:IssueDateTime", True), "udt:DateTimeString", ""))
+        xPos = 0
+        Do
+            ' Every header note is appended in document order, joined as in ReadXml_UBL.
+            xPos = FindString(xBuffer, "<ram:IncludedNote", xPos + 1, True)
+            If xPos > 0 Then
+                If Len(xRechData.Memo) > 0 Then xRechData.Memo &= "\n"
+                xRechData.Memo &= xmlGetValue(Mid(xBuffer, xPos), "ram:Content", "")
+            End If
+        Loop While xPos <> 0
+
+        xAgreement = xmlExtractBlock(sXmlBuffer, "ram:ApplicableHeaderTradeAgreement", True)
+        xRechData.BuyerReference = xmlGetValue(xAgreement, "ram:BuyerReference", "")
+        xRechData.SalesOrderID = xmlGetValue(xmlExtractBlock(xAgreement, "ram:SellerOrderReferencedDocument", True), "ram:IssuerAssignedID", "")
+        xRechData.OrderNo = xmlGetValue(xmlExtractBlock(xAgreement, "ram:BuyerOrderReferencedDocument", True), "ram:IssuerAssignedID", "")
+        xRechData.ContractNo = xmlGetValue(xmlExtractBlock(xAgreement, "ram:ContractReferencedDocument", True), "ram:IssuerAssignedID", "")
+        xRechData.ProjectNo = xmlGetValue(xmlExtractBlock(xAgreement, "ram:SpecifiedProcuringProject", True), "ram:ID", "")
+
+        'read attachments/invoice...
+        xPos = 0
+        Do
+            Dim xTempname As String
+            xPos = FindString(xAgreement, "<ram:AdditionalReferencedDocument", xPos + 1, True)
+            If xPos > 0 Then
+                xBlock = xmlExtractBlock(Mid(xAgreement, xPos), "ram:AdditionalReferencedDocument", True)
+                If Len(xBlock) > 0 Then
+                    xAttach = New Attachment("", "", "", "")
+                    xAttach.ID = xmlGetValue(xBlock, "ram:IssuerAssignedID", "")
+                    xAttach.Description = xmlGetValue(xBlock, "ram:Name", "")
+                    xAttach.ExternalURL = xmlGetValue(xBlock, "ram:URIID", "")
+                    xAttach.File = xmlGetValue(xBlock, "ram:AttachmentBinaryObject", "filename")
+                    xAttach.MimeCode = xmlGetValue(xBlock, "ram:AttachmentBinaryObject", "mimeCode")
+                    If ExtractAttachments Then
+                        ' Written only inside AttachPath, then the Base64 text is dropped, as in
+                        ' ReadXml_UBL.
+                        xAttach.BinaryData = xmlGetValue(xBlock, "ram:AttachmentBinaryObject", "")
+                        If Len(xAttach.BinaryData) > 0 And Len(xAttach.File) > 0 Then
+                            xTempname = AttachPath & xAttach.File
+                            If IsPathInFolder(AttachPath, xAttach.File) Then
+                                If Base64ToFile(xTempname, xAttach.BinaryData) Then xAttach.Filename = xTempname
+                            End If
+                        End If
+                        xAttach.BinaryData = ""
+                    End If
+                    xAnlagen.Add(xAttach)
+                End If
+            End If
+        Loop While xPos <> 0
+
+        'read seller and buyer: both parties have the same layout and are read alike
+        For i = 1 To 2
+            xBuffer = xmlExtractBlock(xAgreement, IIf(i = 1, "ram:SellerTradeParty", "ram:BuyerTradeParty"), True)
+            Dim xParty As New SellerData()
+            xParty.CreditorNo = xmlGetValue(xBuffer, "ram:GlobalID", "")
+            xParty.SellerName = xmlGetValue(xBuffer, "ram:Name", "")
+            xParty.TradeAgreement = xmlGetValue(xBuffer, "ram:Description", "")
+            xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedLegalOrganization", True)
+            xParty.TradeNo = xmlGetValue(xBlock, "ram:ID", "")
+            xParty.TradeName = xmlGetValue(xBlock, "ram:TradingBusinessName", "")
+            xBlock = xmlExtractBlock(xBuffer, "ram:DefinedTradeContact", True)
+            xParty.ContactName = xmlGetValue(xBlock, "ram:PersonName", "")
+            xParty.ContactPhone = xmlGetValue(xmlExtractBlock(xBlock, "ram:TelephoneUniversalCommunication", True), "ram:CompleteNumber", "")
+            xParty.ContactEMail = xmlGetValue(xmlExtractBlock(xBlock, "ram:EmailURIUniversalCommunication", True), "ram:URIID", "")
+            xBlock = xmlExtractBlock(xBuffer, "ram:PostalTradeAddress", True)
+            xParty.PostalZipCode = xmlGetValue(xBlock, "ram:PostcodeCode", "")
+            xParty.PostalLine1 = xmlGetValue(xBlock, "ram:LineOne", "")
+            xParty.PostalLine2 = xmlGetValue(xBlock, "ram:LineTwo", "")
+            xParty.PostalLine3 = xmlGetValue(xBlock, "ram:LineThree", "")
+            xParty.PostalCity = xmlGetValue(xBlock, "ram:CityName", "")
+            xParty.PostalCountryCode = xmlGetValue(xBlock, "ram:CountryID", "")
+            ' The contact's e-mail (EmailURIUniversalCommunication) comes first, so the party's
+            ' own address is read inside its URIUniversalCommunication block.
+            xParty.SellerEMail = xmlGetValue(xmlExtractBlock(xBuffer, "ram:URIUniversalCommunication", True), "ram:URIID", "")
+            xPos = 0
+            Do
+                xPos = FindString(xBuffer, "<ram:SpecifiedTaxRegistration", xPos + 1, True)
+                If xPos > 0 Then
+                    xBlock = xmlExtractBlock(Mid(xBuffer, xPos), "ram:SpecifiedTaxRegistration", True)
+                    ' Scheme VA fills the VAT ID and FC the tax number; others are ignored.
+                    Select Case UCase(xmlGetValue(xBlock, "ram:ID", "schemeID"))
+                        Case "VA"
+                            xParty.VATRegistrationID = xmlGetValue(xBlock, "ram:ID", "")
+                        Case "FC"
+                            xParty.TaxRegistrationNo = xmlGetValue(xBlock, "ram:ID", "")
+                    End Select
+                End If
+            Loop While xPos <> 0
+
+            If i = 1 Then
+                xRechOwner = xParty
+            Else
+                ' For the buyer, GlobalID, description and tax number are not stored, as in
+                ' ReadXml_UBL.
+                xRechCustomer = New CustomerData(xParty.SellerName, xParty.TradeName, "", xParty.TradeNo, xParty.VATRegistrationID, xParty.SellerEMail, xParty.PostalLine1, xParty.PostalLine2, xParty.PostalLine3, xParty.PostalZipCode, xParty.PostalCity, xParty.PostalCountryCode, xParty.ContactName, xParty.ContactEMail, xParty.ContactPhone)
+                ' The buyer's own ID is the party's first element. Without it, the first ram:ID
+                ' would be that of the legal organisation or the tax registration.
+                If Left(xBuffer, 7) = "<ram:ID" Then xRechCustomer.DebitorNo = xmlGetValue(xBuffer, "ram:ID", "")
+            End If
+        Next
+
+        'read delivery data
+        xBuffer = xmlExtractBlock(sXmlBuffer, "ram:ApplicableHeaderTradeDelivery", True)
+        If Len(xBuffer) > 0 Then
+            ' The actual delivery date is stored in the invoice data, not the delivery data.
+            xRechData.DeliveryDate = xmlGetDate(xmlGetValue(xmlExtractBlock(xBuffer, "ram:ActualDeliverySupplyChainEvent", True), "udt:DateTimeString", ""))
+            xBuffer = xmlExtractBlock(xBuffer, "ram:ShipToTradeParty", True)
+            If Len(xBuffer) > 0 Then
+                xRechDelivery.DeliveryLocation = xmlGetValue(xBuffer, "ram:ID", "")
+                xRechDelivery.RecipientName = xmlGetValue(xBuffer, "ram:Name", "")
+                xBlock = xmlExtractBlock(xBuffer, "ram:PostalTradeAddress", True)
+                xRechDelivery.PostalZipCode = xmlGetValue(xBlock, "ram:PostcodeCode", "")
+                xRechDelivery.PostalLine1 = xmlGetValue(xBlock, "ram:LineOne", "")
+                xRechDelivery.PostalLine2 = xmlGetValue(xBlock, "ram:LineTwo", "")
+                xRechDelivery.PostalCity = xmlGetValue(xBlock, "ram:CityName", "")
+                xRechDelivery.PostalCountryCode = xmlGetValue(xBlock, "ram:CountryID", "")
+            End If
+        End If
+
+        'read settlement: payment, taxes, allowances/charges, totals
+        xBuffer = xmlExtractBlock(sXmlBuffer, "ram:ApplicableHeaderTradeSettlement", True)
+        xRechZahlung.CdtrId = xmlGetValue(xBuffer, "ram:CreditorReferenceID", "")
+        xRechZahlung.UsageDescr = xmlGetValue(xBuffer, "ram:PaymentReference", "")
+        xRechData.CurrencyCode = xmlGetValue(xBuffer, "ram:InvoiceCurrencyCode", "")
+        xRechData.TaxCurrencyCode = xmlGetValue(xBuffer, "ram:TaxCurrencyCode", "")
+
+        xBlock = xmlExtractBlock(xBuffer, "ram:TaxApplicableTradeCurrencyExchange", True)
+        If Len(xBlock) > 0 Then
+            xRechData.SourceCurrencyCode = xmlGetValue(xBlock, "ram:SourceCurrencyCode", "")
+            xRechData.TargetCurrencyCode = xmlGetValue(xBlock, "ram:TargetCurrencyCode", "")
+            xRechData.ConversionRate = xmlGetValue(xBlock, "ram:ConversionRate", "")
+            xRechData.ConversionDate = xmlGetDate(xmlGetValue(xBlock, "udt:DateTimeString", ""))
+        End If
+
+        xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedTradeSettlementPaymentMeans", True)
+        If Len(xBlock) > 0 Then
+            xRechZahlung.Code = xmlGetValue(xBlock, "ram:TypeCode", "")
+            ' The IBAN is that of the payer account (direct debit) or else of the payee account.
+            xRechZahlung.IBAN = xmlGetValue(xBlock, "ram:IBANID", "")
+            xRechZahlung.AccountName = xmlGetValue(xmlExtractBlock(xBlock, "ram:PayeePartyCreditorFinancialAccount", True), "ram:AccountName", "")
+            xRechZahlung.BIC = xmlGetValue(xmlExtractBlock(xBlock, "ram:PayeeSpecifiedCreditorFinancialInstitution", True), "ram:BICID", "")
+            xBlock = xmlExtractBlock(xBlock, "ram:ApplicableTradeSettlementFinancialCard", True)
+            xRechZahlung.CardAccountNo = xmlGetValue(xBlock, "ram:ID", "")
+            xRechZahlung.CardAccountName = xmlGetValue(xBlock, "ram:CardholderName", "")
+        End If
+
+        ' Only the first payment terms block is read, with line breaks removed. One PaymentTerm
+        ' entry is always added, as in ReadXml_UBL.
+        xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedTradePaymentTerms", True)
+        xRechZahlung.PaymentTerm = StripCrLf(xmlGetValue(xBlock, "ram:Description", ""))
+        xRechZahlung.MandateRef = xmlGetValue(xBlock, "ram:DirectDebitMandateID", "")
+        xRechData.PaymentDate = xmlGetDate(xmlGetValue(xmlExtractBlock(xBlock, "ram:DueDateDateTime", True), "udt:DateTimeString", ""))
+        Dim xPaymentTerm As New PaymentTerm
+        xPaymentTerm.Description = xRechZahlung.PaymentTerm
+        xPaymentTerm.PaymentDate = xRechData.PaymentDate
+        xZahlung.Add(xPaymentTerm)
+
+        xBlock = xmlExtractBlock(xBuffer, "ram:BillingSpecifiedPeriod", True)
+        If Len(xBlock) > 0 Then
+            xRechData.BillingDateFrom = xmlGetDate(xmlGetValue(xmlExtractBlock(xBlock, "ram:StartDateTime", True), "udt:DateTimeString", ""))
+            xRechData.BillingDateTo = xmlGetDate(xmlGetValue(xmlExtractBlock(xBlock, "ram:EndDateTime", True), "udt:DateTimeString", ""))
+        End If
+
+        xBlock = xmlExtractBlock(xBuffer, "ram:InvoiceReferencedDocument", True)
+        If Len(xBlock) > 0 Then
+            xRechData.PrevInvNo = xmlGetValue(xBlock, "ram:IssuerAssignedID", "")
+            xRechData.PrevInvDate = xmlGetDate(xmlGetValue(xBlock, "qdt:DateTimeString", ""))
+        End If
+
+        'read tax positions
+        xPos = 0
+        Do
+            xPos = FindString(xBuffer, "<ram:ApplicableTradeTax", xPos + 1, True)
+            If xPos > 0 Then
+                xBlock = xmlExtractBlock(Mid(xBuffer, xPos), "ram:ApplicableTradeTax", True)
+                If Len(xBlock) > 0 Then
+                    Dim xTaxPos As New TaxPos("", "", 0, 0, 0, 0, "")
+                    xTaxPos.SumTax = ValD(xmlGetValue(xBlock, "ram:CalculatedAmount", ""))
+                    xTaxPos.SumNet = ValD(xmlGetValue(xBlock, "ram:BasisAmount", ""))
+                    xTaxPos.TaxCategoryCode = xmlGetValue(xBlock, "ram:CategoryCode", "")
+                    xTaxPos.TaxPercentage = ValD(xmlGetValue(xBlock, "ram:RateApplicablePercent", ""))
+                    xTaxPos.ReasonText = xmlGetValue(xBlock, "ram:ExemptionReason", "")
+                    ' As in ReadXml_UBL, categories other than S and Z without a reason get the
+                    ' MapSteuerKat text of their code.
+                    If Len(xTaxPos.ReasonText) = 0 And xTaxPos.TaxCategoryCode <> "S" And xTaxPos.TaxCategoryCode <> "Z" Then
+                        If IsInCollection(MapSteuerKat, xTaxPos.TaxCategoryCode) Then
+                            xTaxPos.ReasonText = CStr(MapSteuerKat(xTaxPos.TaxCategoryCode))
+                        End If
+                    End If
+                    xSteuerPos.Add(xTaxPos)
+                End If
+            End If
+        Loop While xPos <> 0
+
+        'read document allowances/charges (those of the lines are outside this block)
+        xPos = 0
+        Do
+            xPos = FindString(xBuffer, "<ram:SpecifiedTradeAllowanceCharge", xPos + 1, True)
+            If xPos > 0 Then
+                xBlock = xmlExtractBlock(Mid(xBuffer, xPos), "ram:SpecifiedTradeAllowanceCharge", True)
+                If Len(xBlock) > 0 Then
+                    Dim xNachlass As New ChargeAllowance(False, 0, 0, 0, 0, 0, "", "", 0)
+                    xNachlass.Indicator = xmlGetBool(xmlGetValue(xBlock, "udt:Indicator", ""))
+                    xNachlass.ReasonText = xmlGetValue(xBlock, "ram:Reason", "")
+                    xNachlass.Percentage = ValD(xmlGetValue(xBlock, "ram:CalculationPercent", ""))
+                    xNachlass.AmountNet = ValD(xmlGetValue(xBlock, "ram:ActualAmount", ""))
+                    xNachlass.BaseNet = ValD(xmlGetValue(xBlock, "ram:BasisAmount", ""))
+                    xNachlass.TaxCategoryCode = xmlGetValue(xBlock, "ram:CategoryCode", "")
+                    xNachlass.TaxPercentage = ValD(xmlGetValue(xBlock, "ram:RateApplicablePercent", ""))
+                    xNachlassPos.Add(xNachlass)
+                End If
+            End If
+        Loop While xPos <> 0
+
+        'read summary
+        xBuffer = xmlExtractBlock(xBuffer, "ram:SpecifiedTradeSettlementHeaderMonetarySummation", True)
+        If Len(xBuffer) > 0 Then
+            xRechSumme.SumInvPosNet = ValD(xmlGetValue(xBuffer, "ram:LineTotalAmount", ""))
+            xRechSumme.SumCharge = ValD(xmlGetValue(xBuffer, "ram:ChargeTotalAmount", ""))
+            xRechSumme.SumAllowance = ValD(xmlGetValue(xBuffer, "ram:AllowanceTotalAmount", ""))
+            xRechSumme.SumInvoiceNet = ValD(xmlGetValue(xBuffer, "ram:TaxBasisTotalAmount", ""))
+            ' The tax total in the invoice currency, else the first one. A second total in a
+            ' differing tax currency is read only when that currency is declared.
+            If FindString(xBuffer, "<ram:TaxTotalAmount currencyID=" & QuoteString(xRechData.CurrencyCode, "")) > 0 Then
+                xRechSumme.SumInvoiceTax = ValD(xmlGetValue(xBuffer, "ram:TaxTotalAmount currencyID=" & QuoteString(xRechData.CurrencyCode, ""), ""))
+            Else
+                xRechSumme.SumInvoiceTax = ValD(xmlGetValue(xBuffer, "ram:TaxTotalAmount", ""))
+            End If
+            If Len(xRechData.TaxCurrencyCode) > 0 And xRechData.TaxCurrencyCode <> xRechData.CurrencyCode Then
+                xRechSumme.SumTaxCurrency = ValD(xmlGetValue(xBuffer, "ram:TaxTotalAmount currencyID=" & QuoteString(xRechData.TaxCurrencyCode, ""), ""))
+            End If
+            xRechSumme.SumRounding = ValD(xmlGetValue(xBuffer, "ram:RoundingAmount", ""))
+            xRechSumme.SumInvoiceGross = ValD(xmlGetValue(xBuffer, "ram:GrandTotalAmount", ""))
+            xRechSumme.SumPrepaid = ValD(xmlGetValue(xBuffer, "ram:TotalPrepaidAmount", ""))
+            xRechSumme.SumPayable = ValD(xmlGetValue(xBuffer, "ram:DuePayableAmount", ""))
+        End If
+
+        'read invoice positions
+        xPos = 0
+        Do
+            xPos = FindString(sXmlBuffer, "<ram:IncludedSupplyChainTradeLineItem", xPos + 1, True)
+            If xPos > 0 Then
+                xBuffer = xmlExtractBlock(Mid(sXmlBuffer, xPos), "ram:IncludedSupplyChainTradeLineItem", True)
+                If Len(xBuffer) > 0 Then
+                    Dim xPosition As New InvoicePos("", "", "", "", "", 0, "", 0, 0, "", 0, "", "", 0, 0, 0, "", "", "", "", "", "", "")
+                    xBlock = xmlExtractBlock(xBuffer, "ram:AssociatedDocumentLineDocument", True)
+                    xPosition.PosNr = xmlGetValue(xBlock, "ram:LineID", "")
+                    xPosition.ArticleText = xmlGetValue(xBlock, "ram:Content", "")
+                    xPosition.ArticlePos = xmlGetValue(xmlExtractBlock(xBuffer, "ram:BuyerOrderReferencedDocument", True), "ram:LineID", "")
+                    xPosition.Quantity = ValD(xmlGetValue(xBuffer, "ram:BilledQuantity", ""))
+                    xPosition.UnitCode = xmlGetValue(xBuffer, "ram:BilledQuantity", "unitCode")
+                    xPosition.SumNet = ValD(xmlGetValue(xmlExtractBlock(xBuffer, "ram:SpecifiedTradeSettlementLineMonetarySummation", True), "ram:LineTotalAmount", ""))
+
+                    'read article
+                    xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedTradeProduct", True)
+                    xPosition.ItemStdID = xmlGetValue(xBlock, "ram:GlobalID", "")
+                    xPosition.ItemStdIDScheme = xmlGetValue(xBlock, "ram:GlobalID", "schemeID")
+                    xPosition.ArticleNo = xmlGetValue(xBlock, "ram:SellerAssignedID", "")
+                    xPosition.ItemBuyersID = xmlGetValue(xBlock, "ram:BuyerAssignedID", "")
+                    xPosition.ArticleName = xmlGetValue(xBlock, "ram:Name", "")
+                    xPosition.ArticleDescr = xmlGetValue(xBlock, "ram:Description", "")
+                    xPosition.ItemClassID = xmlGetValue(xBlock, "ram:ClassCode", "")
+                    xPosition.ItemClassIDScheme = xmlGetValue(xBlock, "ram:ClassCode", "listID")
+                    xPosition.ItemOriginCountry = xmlGetValue(xmlExtractBlock(xBlock, "ram:OriginTradeCountry", True), "ram:ID", "")
+
+                    'read line tax and billing date
+                    xBlock = xmlExtractBlock(xBuffer, "ram:ApplicableTradeTax", True)
+                    xPosition.TaxCategoryCode = xmlGetValue(xBlock, "ram:CategoryCode", "")
+                    xPosition.TaxPercentage = ValD(xmlGetValue(xBlock, "ram:RateApplicablePercent", ""))
+                    xBlock = xmlExtractBlock(xBuffer, "ram:BillingSpecifiedPeriod", True)
+                    If Len(xBlock) > 0 Then
+                        xPosition.DateFrom = xmlGetDate(xmlGetValue(xmlExtractBlock(xBlock, "ram:StartDateTime", True), "udt:DateTimeString", ""))
+                        xPosition.DateTo = xmlGetDate(xmlGetValue(xmlExtractBlock(xBlock, "ram:EndDateTime", True), "udt:DateTimeString", ""))
+                    End If
+
+                    'read line discount
+                    xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedTradeAllowanceCharge", True)
+                    If Len(xBlock) > 0 Then
+                        xPosition.Indicator = xmlGetBool(xmlGetValue(xBlock, "udt:Indicator", ""))
+                        xPosition.DiscountReason = xmlGetValue(xBlock, "ram:Reason", "")
+                        xPosition.DiscountPercentage = ValD(xmlGetValue(xBlock, "ram:CalculationPercent", ""))
+                        xPosition.DiscountAmountNet = ValD(xmlGetValue(xBlock, "ram:ActualAmount", ""))
+                        xPosition.BaseAmount = ValD(xmlGetValue(xBlock, "ram:BasisAmount", ""))
+                        xPosition.BaseAmountOrg = xmlGetValue(xBlock, "ram:BasisAmount", "")
+                    End If
+
+                    'read prices
+                    xBlock = xmlExtractBlock(xBuffer, "ram:NetPriceProductTradePrice", True)
+                    xPosition.PricePerUnitNet = ValD(xmlGetValue(xBlock, "ram:ChargeAmount", ""))
+                    xPosition.PricePerUnitOrg = xmlGetValue(xBlock, "ram:ChargeAmount", "")
+                    ' The gross price and its allowance are used only when the line gave no
+                    ' discount percentage, as in ReadXml_UBL. The gross price is the base amount.
+                    xBlock = xmlExtractBlock(xBuffer, "ram:GrossPriceProductTradePrice", True)
+                    If xPosition.DiscountPercentage = 0 And Len(xBlock) > 0 Then
+                        xPosition.BaseAmount = ValD(xmlGetValue(xBlock, "ram:ChargeAmount", ""))
+                        xPosition.BaseAmountOrg = xmlGetValue(xBlock, "ram:ChargeAmount", "")
+                        xBlock = xmlExtractBlock(xBlock, "ram:AppliedTradeAllowanceCharge", True)
+                        If Len(xBlock) > 0 Then
+                            xPosition.Indicator = xmlGetBool(xmlGetValue(xBlock, "udt:Indicator", ""))
+                            xPosition.DiscountAmountNet = ValD(xmlGetValue(xBlock, "ram:ActualAmount", ""))
+                        End If
+                    End If
+
+                    xRechPos.Add(xPosition)
+                End If
+            End If
+        Loop While xPos <> 0
+        Return bResult
     End Function
 
     ''' <summary>
