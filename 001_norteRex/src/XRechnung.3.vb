@@ -306,7 +306,7 @@ Partial Public Class XRechnung
                     ' UBLVersionID fallback applies only to unprefixed documents.
                     bValid = FindString(s, "urn:cen.eu:en16931:2017#compliant#urn:fdc:peppol.eu:2017:poacc:billing:3.0", 1, True) > 0 Or FindString(s, "urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0", 1, True) > 0
                     If bValid Then r = 1
-                ElseIf (FindString(sXmlBuffer, "<Invoice ", 1, True) > 0 Or FindString(sXmlBuffer, "<CreditNote ", 1, True) > 0) And FindString(sXmlBuffer, "urn:oasis:names:specification:ubl:schema:xsd:Invoice-2", 1, True) > 0 Then
+                ElseIf (FindString(sXmlBuffer, "<Invoice ", 1, True) > 0 Or FindString(sXmlBuffer, "<CreditNote ", 1, True) > 0) And (FindString(sXmlBuffer, "urn:oasis:names:specification:ubl:schema:xsd:Invoice-2", 1, True) > 0 Or FindString(sXmlBuffer, "urn:oasis:names:specification:ubl:schema:xsd:CreditNote-2", 1, True) > 0) Then
                     s = LCase(xmlGetValue(sXmlBuffer, "cbc:CustomizationID", ""))
                     If FindString(s, "urn:cen.eu:en16931:2017#compliant#urn:fdc:peppol.eu:2017:poacc:billing:3.0", 1, True) > 0 Or FindString(s, "urn:cen.eu:en16931:2017#compliant#urn:xeinkauf.de:kosit:xrechnung_3.0", 1, True) > 0 Then
                         r = 1

@@ -316,6 +316,14 @@ Partial Public Class XRechnung
             Loop While xPos <> 0
         End If
 
+        xBlock = xmlExtractBlock(sXmlBuffer, "cac:TaxExchangeRate", True)
+        If Len(xBlock) > 0 Then
+            xRechData.SourceCurrencyCode = xmlGetValue(xBlock, "cbc:SourceCurrencyCode", "")
+            xRechData.TargetCurrencyCode = xmlGetValue(xBlock, "cbc:TargetCurrencyCode", "")
+            xRechData.ConversionRate = xmlGetValue(xBlock, "cbc:CalculationRate", "")
+            xRechData.ConversionDate = xmlGetDate(xmlGetValue(xBlock, "cbc:Date", ""))
+        End If
+
         xTotalPos = 0
         Do
             'read total values
@@ -323,16 +331,16 @@ Partial Public Class XRechnung
             If xTotalPos > 0 Then
                 xBuffer = xmlExtractBlock(Mid(sXmlBuffer, xTotalPos), "cac:TaxTotal", True)
                 If Len(xBuffer) > 0 Then
-                    If FindString(xBlock, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.CurrencyCode, "")) > 0 Then
-                        xRechSumme.SumInvoiceTax = ValD(xmlGetValue(xBlock, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.CurrencyCode, ""), ""))
+                    If FindString(sXmlBuffer, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.CurrencyCode, "")) > 0 Then
+                        xRechSumme.SumInvoiceTax = ValD(xmlGetValue(sXmlBuffer, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.CurrencyCode, ""), ""))
                     Else
                         xRechSumme.SumInvoiceTax = ValD(xmlGetValue(xBuffer, "cbc:TaxAmount", ""))
                     End If
                     ' The tax-currency total is read only when a second, different tax currency is
                     ' declared.
                     If Len(xRechData.TaxCurrencyCode) > 0 And xRechData.TaxCurrencyCode <> xRechData.CurrencyCode Then
-                        If FindString(xBlock, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.TaxCurrencyCode, "")) > 0 Then
-                            xRechSumme.SumTaxCurrency = ValD(xmlGetValue(xBlock, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.TaxCurrencyCode, ""), ""))
+                        If FindString(sXmlBuffer, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.TaxCurrencyCode, "")) > 0 Then
+                            xRechSumme.SumTaxCurrency = ValD(xmlGetValue(sXmlBuffer, "cbc:TaxAmount currencyID=" & QuoteString(xRechData.TaxCurrencyCode, ""), ""))
                         End If
                     End If
 

@@ -49,6 +49,7 @@ Partial Public Class XRechnung
                 ' A result of 1 means UBL and any other positive value means CII. Zero or less
                 ' skips both readers, so Success stays False.
                 Rech = IsValidXRechnung(xml)
+                If Rech = 0 Then _ErrCode = XRErrCode.ErrorXRReadWrongFormat
 
                 If Rech > 0 Then
 

@@ -33,6 +33,7 @@ Partial Public Class XRechnung
                 Try
                     xmlText = File.ReadAllText(Filename)
                     Dim xmlKind As Integer = IsValidXRechnung(xmlText)
+                    If xmlKind = 0 Then _ErrCode = XRErrCode.ErrorXRReadWrongFormat
                     If xmlKind > 0 Then
                         ' IsValidXRechnung returns 0 or less for unrecognised content; 1 selects
                         ' UBL and any higher value selects CII.

@@ -38,7 +38,7 @@ Module modBasic
                         sText = ReplaceString(sText, s, "€")
                     Else
                         If Left(sRem, 1) = "x" Then
-                            j = CInt(Val("&" & Mid(sRem, 2)))
+                            j = CInt(Val("&H" & Mid(sRem, 2)))
                         Else
                             j = CInt(Val(sRem))
                         End If
