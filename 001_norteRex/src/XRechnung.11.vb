@@ -385,8 +385,9 @@ Partial Public Class XRechnung
             _ErrCode = XRErrCode.ErrorNone
 
             ' An invoice-wide VAT rule of E, K or G replaces this entry's own category and forces
-            ' 0 percent. Gross then equals net in every derivation.
-            If _VATRule = "E" Or _VATRule = "K" Or _VATRule = "G" Then
+            ' 0 percent. Gross then equals net in every derivation. A "*" entry keeps its category
+            ' so that CreateTaxTotal still spreads it; the spread entries get the rule here.
+            If (_VATRule = "E" Or _VATRule = "K" Or _VATRule = "G") And _TaxCategoryCode <> "*" Then
 
                 _TaxCategoryCode = _VATRule
                 _TaxPercentage = 0
@@ -465,7 +466,7 @@ Partial Public Class XRechnung
                 ' the same field, so an E/K/G override is what gets checked here.
                 If Not (_Percentage > 0 And _AmountNet = 0 And _TaxCategoryCode = "*") Then
                     If Not IsInCollection(MapSteuerKat, TaxCategoryCode) Then
-                        _ErrCode = XRErrCode.ErrorXRPositionTaxCategory
+                        _ErrCode = XRErrCode.ErrorXRChargeTaxCategory
                     End If
                 End If
             End If

@@ -96,7 +96,7 @@ Partial Public Class XRechnung
       modBasic.MapExtension.Add("text/csv", "csv")
       modBasic.MapExtension.Add("application/vnd.openxmlformats-officedocument.spreadsheetml.sheet", "xls")
       modBasic.MapExtension.Add("application/vnd.openxmlformats-officedocument.spreadsheetml.sheet", "xlsx")
-      modBasic.MapExtension.Add("application/vnd.oasis.opendocument.spreadsheet", "otd")
+      modBasic.MapExtension.Add("application/vnd.oasis.opendocument.spreadsheet", "ods")
     End If
 
     If IsNothing(modBasic.MapZahlCode) Then

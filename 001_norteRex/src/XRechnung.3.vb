@@ -132,6 +132,7 @@ Partial Public Class XRechnung
     Private Sub CreateMonetaryTotal()
         ' Summen- und Steuerinformationen löschen
         _RechSumme = New InvoiceSum()
+        _RechSumme.SumPrepaid = _PaidAmount
         Dim Anz As Integer, i As Integer, P As InvoicePos
         If Not IsNothing(_RechPos) Then
             Anz = _RechPos.Count

@@ -320,10 +320,10 @@ Partial Public Class XRechnung
         newAttachment.ValidateData()
         _ErrCode = newAttachment.ErrCode
         If newAttachment.IsValid Then
-            ' Collection is 1-based. A duplicate is found by comparing the File values; the new
-            ' attachment is then discarded and the existing one kept.
+            ' Collection is 1-based. A duplicate is found by comparing the File values of file
+            ' attachments; the new attachment is then discarded and the existing one kept.
             For i As Integer = 1 To _Anlagen.Count
-                If CType(_Anlagen(i), Attachment).File = newAttachment.File Then
+                If CType(_Anlagen(i), Attachment).File = newAttachment.File And modBasic.Len(newAttachment.File) > 0 Then
                     _ErrCode = XRErrCode.ErrorXRAttachmentDuplicateFilename
                     Exit For
                 End If

@@ -245,11 +245,11 @@ Partial Public Class XRechnung
     Dim sRet As String = ""
     If modBasic.Len(xmlSetValue) > 0 Then
       If modBasic.Len(xmlAttr) > 0 Then
-        ' Tabs become spaces before escaping. The value is escaped for XML, but xmlAttr is
-        ' inserted as given and must already be valid attribute markup.
-        sRet = AddSpace(SpaceCount) & "<" & xmlTag & " " & Trim(xmlAttr) & ">" & System.Security.SecurityElement.Escape(Replace(xmlSetValue, modBasic.Chr(9), " ")) & "</" & xmlTag & ">"
+        ' Tabs become spaces. The value must already be escaped (modBasic.xmlSetValue), and
+        ' xmlAttr is inserted as given and must already be valid attribute markup.
+        sRet = AddSpace(SpaceCount) & "<" & xmlTag & " " & Trim(xmlAttr) & ">" & Replace(xmlSetValue, modBasic.Chr(9), " ") & "</" & xmlTag & ">"
       Else
-        sRet = AddSpace(SpaceCount) & "<" & xmlTag & ">" & System.Security.SecurityElement.Escape(Replace(xmlSetValue, modBasic.Chr(9), " ")) & "</" & xmlTag & ">"
+        sRet = AddSpace(SpaceCount) & "<" & xmlTag & ">" & Replace(xmlSetValue, modBasic.Chr(9), " ") & "</" & xmlTag & ">"
       End If
       ' In compressed mode AddCrLf returns nothing, so the line break appears only in formatted
       ' output.
