@@ -43,7 +43,7 @@ Partial Public Class XRechnung
     Set(value As String)
       _TempPath = value
       ' A trailing separator is added so file names can be appended directly to the path.
-      AppendSlash(_TempPath)
+      _TempPath = AppendSlash(_TempPath)
     End Set
   End Property
 
@@ -249,11 +249,11 @@ Partial Public Class XRechnung
       If _ErrCode = XRErrCode.ErrorNone Then
 
         Dim Conv As New CConvToPDFA()
-        Dim sfName = _TempPath & "factur-x.xml"
+        Dim sfName = TempPath & "factur-x.xml"
         FileCopy(sXmlFile, sfName)
         ' The result is written to a timestamped temp file first. The target, which may be the
         ' input PDF itself, is only overwritten after the conversion succeeds.
-        Dim sOutfile2 = _TempPath & "zugferd-" & DateTime.UtcNow.ToFileTimeUtc() & ".pdf"
+        Dim sOutfile2 = TempPath & "zugferd-" & DateTime.UtcNow.ToFileTimeUtc() & ".pdf"
 
         ' This code stays set if ConvertFile fails.
         _ErrCode = XRErrCode.ErrorXRZUGFeRDConvert
@@ -312,7 +312,7 @@ Partial Public Class XRechnung
       If _ErrCode = XRErrCode.ErrorNone Then
 
         Dim c As New CConvToPDFA()
-        sXmlFileName = _TempPath & "factur-" & DateTime.UtcNow.ToFileTimeUtc() & ".xml"
+        sXmlFileName = TempPath & "factur-" & DateTime.UtcNow.ToFileTimeUtc() & ".xml"
 
         ' This code stays set if no embedded invoice is found.
         _ErrCode = XRErrCode.ErrorXRZUGFeRDExtract
