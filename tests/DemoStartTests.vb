@@ -42,4 +42,27 @@ Public Class DemoStartTests
         Assert.Equal({"90,00", "17,10", "107,10"}, sums)
     End Sub
 
+    <Fact>
+    Public Sub MasterDataOkTakesEditsAndPaymentFieldsFollowCancelKeepsThem()
+        Dim afterOk = "", afterCancel = ""
+        Dim edit = Function(ok As String) CType(Sub(d As Form)
+                                                     d.Controls.Find("txtData_14", True)(0).Text = "DE02120300000000202051"
+                                                     CType(d.Controls.Find(ok, True)(0), Button).PerformClick()
+                                                 End Sub, Action(Of Form))
+        Dialogs.Run(Sub()
+                        XRechnung.Demo.Module1.DoInit()
+                        Using f As New XRechnung.Demo.frmXRCreate
+                            f.Show()
+                            Application.DoEvents()
+                            CType(Box(f, "Button1"), Button).PerformClick()
+                            afterOk = Box(f, "txtZahlung_0").Text
+                            Box(f, "txtZahlung_0").Text = "edited"
+                            CType(Box(f, "Button1"), Button).PerformClick()
+                            afterCancel = Box(f, "txtZahlung_0").Text
+                        End Using
+                    End Sub, "OK", edit("Button1"), edit("Button2"))
+        Assert.Equal("DE02120300000000202051", afterOk)
+        Assert.Equal("edited", afterCancel)
+    End Sub
+
 End Class

@@ -7,14 +7,15 @@ Public Module Dialogs
     ''' <summary>Texts of the message boxes answered during the last Run.</summary>
     Public Seen As New List(Of String)
 
-    Private ReadOnly Answers As New Queue(Of String)
+    Private ReadOnly Answers As New Queue(Of Object)
 
     ''' <summary>
     ''' Runs the action on its own STA thread with a timer that answers each modal window in turn:
     ''' a message box gets the button whose text is the next answer ("OK" when none is queued),
-    ''' a file dialog gets the next answer typed as its file name ("" cancels it).
+    ''' a file dialog gets the next answer typed as its file name ("" cancels it), and an
+    ''' Action(Of Form) answer does with the window what a person would (fill in, click).
     ''' </summary>
-    Public Sub Run(action As Action, ParamArray answersInOrder() As String)
+    Public Sub Run(action As Action, ParamArray answersInOrder() As Object)
         Seen.Clear()
         Answers.Clear()
         For Each a In answersInOrder : Answers.Enqueue(a) : Next
@@ -43,7 +44,8 @@ Public Module Dialogs
             If o.Visible AndAlso o.Modal Then f = o
         Next
         If f Is Nothing Then Exit Sub
-        Dim want As String = If(Answers.Count > 0, Answers.Dequeue(), "OK")
+        Dim want As Object = If(Answers.Count > 0, Answers.Dequeue(), "OK")
+        If TypeOf want Is Action(Of Form) Then CType(want, Action(Of Form))(f) : Exit Sub
         ' Mono's message box draws its text itself and keeps it in a private field.
         Dim texts = f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
             Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
