@@ -47,13 +47,15 @@ Public Module Dialogs
         ' Mono's message box draws its text itself and keeps it in a private field.
         Dim texts = f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
             Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
-        If f.GetType().Name.Contains("FileDialog") Then
-            Dim box = AllControls(f).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.Name.Length = 0 OrElse c.Name.ToLower().Contains("file")) 
-            If want.Length = 0 OrElse box Is Nothing Then
+        ' Mono's file dialog is a form whose "owner" is the FileDialog; its file name box is a private field.
+        Const NP = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim fd = TryCast(f.GetType().GetField("owner", NP)?.GetValue(f), FileDialog)
+        If fd IsNot Nothing Then
+            If want.Length = 0 Then
                 f.DialogResult = DialogResult.Cancel
             Else
-                box.Text = want
-                ClickButton(f, "Open", "Save", "Öffnen", "Speichern")
+                CType(GetType(FileDialog).GetField("fileNameComboBox", NP).GetValue(fd), ComboBox).Text = want
+                ClickButton(f, "Open", "Save")
             End If
             Exit Sub
         End If

@@ -64,7 +64,7 @@ Module Module1
             .FilterIndex = 1
 
             If .ShowDialog Then
-                Return .FileName
+                Return Replace(.FileName, "/", "\") ' Mono: Pfad mit "\" wie unter Windows
             Else
                 Return ""
             End If
@@ -94,7 +94,7 @@ Module Module1
             .OverwritePrompt = True
 
             If .ShowDialog Then
-                Return .FileName
+                Return Replace(.FileName, "/", "\") ' Mono: Pfad mit "\" wie unter Windows
             Else
                 Return ""
             End If
@@ -121,12 +121,16 @@ Module Module1
         ' Example: "C:\in\Rech1.XML" becomes StartPath & "html\Rech1.html". Replace is
         ' case-insensitive and changes every ".xml" in the name.
         sHtmlFile = StartPath & "html\" & _
-                    Replace(Mid(sFile, InStrRev(sFile, "\") + 1), ".xml", ".html", , , CompareMethod.Text)
+                    Replace(Mid(sFile, InStrRev(Replace(sFile, "/", "\"), "\") + 1), ".xml", ".html", , , CompareMethod.Text)
         m_LastDir = Left(sFile, InStrRev(sFile, "\"))
 
         x = New norteRex.XRechnung
         If x.ShowXRechnung(sFile, sHtmlFile, "", True) Then
-            Process.Start(sHtmlFile)
+            Try
+                Process.Start(sHtmlFile)
+            Catch ex As System.ComponentModel.Win32Exception
+                ' Mono oeffnet Dokumente nicht ("Access denied"); die Seite bleibt in html\ stehen.
+            End Try
 
         Else
             MsgBox("Fehler beim Visualisieren der XRechnung!" & vbNewLine & _

@@ -48,6 +48,7 @@ Partial Public Class frmXRCreate
 
             'Stammdaten:
             m_Stammdaten = aFile(0)
+            ShowBankverbindung()                 'wie OK im Stammdaten-Dialog; Zahlungsfelder der Datei folgen unten
 
 
             'Rechnungsempfänger:

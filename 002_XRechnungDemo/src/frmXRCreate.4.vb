@@ -42,17 +42,17 @@ Partial Public Class frmXRCreate
     Private Sub txtAnlage_0_Validated(ByVal sender As Object, _
             ByVal e As System.EventArgs) Handles txtAnlage_0.Validated
 
-        ' An emptied description also clears the value kept in cmdAttach_0.Tag, so a blank row
+        ' An emptied ID box also clears the value kept in cmdAttach_0.Tag, so a blank row
         ' keeps nothing from an earlier attach.
-        If Len(txtAnlageText_0.Text) = 0 Then cmdAttach_0.Tag = ""
+        If Len(txtAnlage_0.Text) = 0 Then cmdAttach_0.Tag = ""
 
     End Sub
 
     Private Sub txtAnlage_1_Validated(ByVal sender As Object, _
             ByVal e As System.EventArgs) Handles txtAnlage_1.Validated
 
-        ' Same rule for the second row: an empty description clears cmdAttach_1.Tag.
-        If Len(txtAnlageText_1.Text) = 0 Then cmdAttach_1.Tag = ""
+        ' Same rule for the second row: an empty ID box clears cmdAttach_1.Tag.
+        If Len(txtAnlage_1.Text) = 0 Then cmdAttach_1.Tag = ""
 
     End Sub
 
