@@ -49,15 +49,6 @@ Public Class ZUGFeRDTests
         Return f
     End Function
 
-    ' After success the form opens the PDF with Process.Start, which Mono's shell start refuses
-    ' here ("Access denied") when no PDF viewer is set up; the PDF is written by then.
-    Private Shared Sub Click(b As Button)
-        Try
-            b.PerformClick()
-        Catch ex As System.ComponentModel.Win32Exception
-        End Try
-    End Sub
-
     Private Shared Function Xmp(d As PdfDocument) As String
         Return Encoding.UTF8.GetString(d.Internals.Catalog.Elements.GetDictionary("/Metadata").Stream.UnfilteredValue)
     End Function
@@ -70,7 +61,7 @@ Public Class ZUGFeRDTests
                         Using f As New XRechnung.Demo.frmZUGFeRD
                             f.Show()
                             f.txtPDFFile.Text = src : f.txtXmlFile.Text = xml : f.txtDestFile.Text = dest
-                            Click(f.Button1)
+                            f.Button1.PerformClick()
                         End Using
                     End Sub)
         Assert.Contains(Dialogs.Seen, Function(s) s.Contains("erfolgreich erstellt") AndAlso s.Contains(dest))
@@ -92,7 +83,7 @@ Public Class ZUGFeRDTests
                         Using f As New XRechnung.Demo.frmZUGFeRD
                             f.Show()
                             f.txtPDFFile.Text = src : f.txtXmlFile.Text = xml
-                            Click(f.Button1)
+                            f.Button1.PerformClick()
                         End Using
                     End Sub, "Yes")
         Assert.Contains(Dialogs.Seen, Function(s) s.Contains("keine Ziel-Datei"))

@@ -129,7 +129,7 @@ Module Module1
             Try
                 Process.Start(sHtmlFile)
             Catch ex As System.ComponentModel.Win32Exception
-                ' Mono oeffnet Dokumente nicht ("Access denied"); die Seite bleibt in html\ stehen.
+                ' Mono öffnet Dokumente nicht ("Access denied"); die Seite bleibt in html\ stehen.
             End Try
 
         Else

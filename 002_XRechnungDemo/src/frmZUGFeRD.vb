@@ -33,7 +33,11 @@ Public Class frmZUGFeRD
             If Len(sDest_File) = 0 Then sDest_File = sPDF_File
             MsgBox("Die ZUGFeRD Rechnung wurde erfolgreich erstellt!" & vbNewLine & vbNewLine & _
                  sDest_File, MsgBoxStyle.Information)
-            Process.Start(sDest_File)
+            Try
+                Process.Start(sDest_File)
+            Catch ex As System.ComponentModel.Win32Exception
+                ' Mono öffnet Dokumente nicht ("Access denied"); die PDF-Datei ist geschrieben.
+            End Try
         Else
             MsgBox("Die ZUGFeRD Rechnung konnte nicht erstellt werden!" & vbNewLine & vbNewLine & _
                     "Fehler " & x.ErrCode.ToString & vbNewLine & x.ErrText, MsgBoxStyle.Exclamation, _
