@@ -44,7 +44,7 @@ Public Class DemoStartTests
 
     <Fact>
     Public Sub MasterDataOkTakesEditsAndPaymentFieldsFollowCancelKeepsThem()
-        Dim afterOk = "", afterCancel = ""
+        Dim afterOk = "", afterCancel = "", usable = False
         Dim edit = Function(ok As String) CType(Sub(d As Form)
                                                      d.Controls.Find("txtData_14", True)(0).Text = "DE02120300000000202051"
                                                      CType(d.Controls.Find(ok, True)(0), Button).PerformClick()
@@ -56,12 +56,14 @@ Public Class DemoStartTests
                             Application.DoEvents()
                             CType(Box(f, "Button1"), Button).PerformClick()
                             afterOk = Box(f, "txtZahlung_0").Text
+                            usable = f.Enabled
                             Box(f, "txtZahlung_0").Text = "edited"
                             CType(Box(f, "Button1"), Button).PerformClick()
                             afterCancel = Box(f, "txtZahlung_0").Text
                         End Using
                     End Sub, "OK", edit("Button1"), edit("Button2"))
         Assert.Equal("DE02120300000000202051", afterOk)
+        Assert.True(usable, "main window stays disabled after the dialog")
         Assert.Equal("edited", afterCancel)
     End Sub
 

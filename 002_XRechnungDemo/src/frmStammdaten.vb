@@ -47,12 +47,13 @@ Public Class frmStammdaten
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         m_Cancel = False
-        ' Hiding instead of closing keeps the form so the caller can still read Data.
-        Me.Hide()
+        ' Setting DialogResult ends ShowDialog and hides the form without disposing it, so the
+        ' caller can still read Data.
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         m_Cancel = True
-        Me.Hide()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 End Class
