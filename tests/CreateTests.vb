@@ -135,6 +135,21 @@ Public Class CreateTests
     End Sub
 
     <Fact>
+    Public Sub HalfCentTaxRoundsAwayFromZero()
+        Dim s As XR.InvoiceSum = Nothing
+        Dialogs.Run(Sub()
+                        Dim x As New XR("DEMO")
+                        x.AddPosition("A", Quantity:=1, PricePerUnitNet:=20.5, TaxCategoryCode:="S", TaxPercentage:=19)
+                        x.AddPosition("B", Quantity:=1, PricePerUnitNet:=14.5, TaxCategoryCode:="S", TaxPercentage:=7)
+                        x.DoCalc()
+                        s = x.XRInvoiceSum()
+                    End Sub)
+        ' 3,895 and 1,015 are held just below the half as Double
+        Assert.Equal({35, 4.92, 39.92}, {s.SumInvoiceNet, s.SumInvoiceTax, s.SumInvoiceGross})
+        Assert.Equal(-3.9, norteRex.modBasic.fnRound(-20.5 / 100 * 19))
+    End Sub
+
+    <Fact>
     Public Sub BadInputGivesItsErrorCode()
         Dim codes As New List(Of E)
         Dialogs.Run(Sub()

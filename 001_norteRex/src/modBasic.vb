@@ -397,7 +397,7 @@ Module modBasic
 
         Dim sgn As Integer = Math.Sign(Value)
         Value = Math.Abs(Value)
-        Value *= 10 ^ decimals
+        Value = Math.Round(Value * 10 ^ decimals, 6)
         Value += 0.5
         Value = Math.Floor(Value)
         Value /= 10 ^ decimals
