@@ -17,7 +17,7 @@ Module Module1
             Case "check"
                 Application.Run(New frmCheckZUGFeRD)
             Case "show"
-                ShowXRechnung(If(args.Length > 1, args(1), ""))
+                ShowXRechnung(If(args.Length > 1, Replace(args(1), "/", "\"), "")) ' Pfad mit "\" wie aus OpenFileDlg
             Case Else
                 Application.Run(New frmXRCreate)
         End Select
@@ -121,7 +121,7 @@ Module Module1
         ' Example: "C:\in\Rech1.XML" becomes StartPath & "html\Rech1.html". Replace is
         ' case-insensitive and changes every ".xml" in the name.
         sHtmlFile = StartPath & "html\" & _
-                    Replace(Mid(sFile, InStrRev(Replace(sFile, "/", "\"), "\") + 1), ".xml", ".html", , , CompareMethod.Text)
+                    Replace(Mid(sFile, InStrRev(sFile, "\") + 1), ".xml", ".html", , , CompareMethod.Text)
         m_LastDir = Left(sFile, InStrRev(sFile, "\"))
 
         x = New norteRex.XRechnung
