@@ -14,7 +14,7 @@ Public Class CreateTests
         Dim x As New XR("DEMO")
         x.SetProperty("XmlFormat", fmt)
         Assert.True(x.SetInvoiceData("R-1", "01.03.2024", DeliveryDate:="01.03.2024", PaymentDate:="15.03.2024", BuyerReference:="Leitweg-ID"))
-        Assert.True(x.SetSellerData("Max", VATRegistrationID:="DE123456789", SellerEMail:="a@b.example", ContactName:="Max", ContactEMail:="a@b.example", ContactPhone:="0123"))
+        Assert.True(x.SetSellerData("Max", CreditorNo:="K-1", VATRegistrationID:="DE123456789", SellerEMail:="a@b.example", ContactName:="Max", ContactEMail:="a@b.example", ContactPhone:="0123"))
         Assert.True(x.SetCustomerData("Kunde <A&B>", CustomerEMail:="k@k.example", PostalLine1:="Hauptstr. 1", PostalZipCode:="10115", PostalCity:="Berlin", PostalCountryCode:="DE"))
         Assert.True(x.SetPaymentData("58", "Max", "DE02120300000000202051", "BYLADEM1001"))
         Return x
@@ -70,6 +70,8 @@ Public Class CreateTests
         Assert.Equal("Software-Entwicklung & Vertrieb", v("//ram:SellerTradeParty//ram:TradingBusinessName"))
         Assert.Equal("Kunde <A&B>", v("//ram:BuyerTradeParty/ram:Name"))
         Assert.Equal("1", v("//ram:IncludedSupplyChainTradeLineItem//ram:LineID"))
+        ' the seller's creditor number has no scheme: ram:ID, not GlobalID
+        Assert.Equal("K-1|", v("//ram:SellerTradeParty/ram:ID") & "|" & v("//ram:SellerTradeParty/ram:GlobalID"))
         Assert.Equal("108", v("//ram:SpecifiedTradeSettlementLineMonetarySummation/ram:LineTotalAmount"))
         Dim sums = {"TaxBasisTotalAmount", "TaxTotalAmount", "GrandTotalAmount", "TotalPrepaidAmount", "DuePayableAmount"}.Select(Function(t) Num(v("//ram:SpecifiedTradeSettlementHeaderMonetarySummation/ram:" & t)))
         Assert.Equal({108, 20.52, 128.52, 50, 78.52}, sums)
@@ -77,18 +79,24 @@ Public Class CreateTests
 
     <Fact>
     Public Sub TotalsWithLineDiscountStarAllowanceRoundingAndPrepaid()
-        Dim s As XR.InvoiceSum = Nothing
+        Dim s As XR.InvoiceSum = Nothing, first As Double() = Nothing, p As XR.InvoicePos = Nothing
         Dialogs.Run(Sub()
                         Dim x As New XR("DEMO")
                         x.AddPosition("A", Quantity:=2, PricePerUnitNet:=50, TaxCategoryCode:="S", TaxPercentage:=19, DiscountPercentage:=10)
                         x.AddPosition("B", Quantity:=1, PricePerUnitNet:=40, TaxCategoryCode:="S", TaxPercentage:=7)
                         x.AddCharge(False, 10, TaxCategoryCode:="*")
                         x.SetProperty("InvTotalAmount", 135.0)
+                        first = {x.XRInvoiceSum().SumAllowance, x.XRInvoiceSum().SumInvoiceNet}
+                        ' a fixed discount comes off the unit price once, however often the line is checked
+                        p = New XR.InvoicePos("C", Quantity:=3, PricePerUnitNet:=10, TaxCategoryCode:="S", TaxPercentage:=19, DiscountAmountNet:=1.5)
+                        p.ValidateData() : p.ValidateData()
                         x.SetProperty("PrepaidAmount", 20.0)
                         x.DoCalc()
                         s = x.XRInvoiceSum()
                     End Sub)
         ' lines 90 + 40; allowance 9 + 4; groups 81 (+15,39) and 36 (+2,52); 135 asked for gives 0,09 rounding
+        Assert.Equal({13, 117}, first)
+        Assert.Equal({8.5, 25.5}, {p.PricePerUnitNet, p.SumNet})
         Assert.Equal({130, 13, 117, 17.91, 134.91, 0.09, 20, 115},
                      {s.SumInvPosNet, s.SumAllowance, s.SumInvoiceNet, s.SumInvoiceTax, s.SumInvoiceGross, Math.Round(s.SumRounding, 2), s.SumPrepaid, s.SumPayable})
     End Sub

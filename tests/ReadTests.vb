@@ -51,7 +51,7 @@ Public Class ReadTests
         Dim plain = Path.Combine(Dir, "plain.xml")
         File.WriteAllText(plain, "<?xml version=""1.0""?><Liste><Eintrag>1</Eintrag></Liste>")
         Dim kinds As New List(Of Integer), codes As New List(Of norteRex.XRechnung.XRErrCode)
-        Dim read = True, shown = True, errText = ""
+        Dim read = True, shown = True, errText = "", after As norteRex.XRechnung.XRErrCode
         Dialogs.Run(Sub()
                         Dim x As New norteRex.XRechnung("DEMO")
                         kinds.Add(x.IsXRechnung(MakeInvoice(x, "ubl.xml")))
@@ -59,8 +59,10 @@ Public Class ReadTests
                         kinds.Add(x.IsXRechnung(plain)) : codes.Add(x.ErrCode) : errText = x.ErrText
                         read = x.ReadFile(plain) : codes.Add(x.ErrCode)
                         shown = x.ShowXRechnung(plain, Dir & "\plain.html", "", True) : codes.Add(x.ErrCode)
+                        kinds.Add(x.IsXRechnung(Path.Combine(Dir, "ubl.xml"))) : after = x.ErrCode
                     End Sub)
-        Assert.Equal({1, 2, 0}, kinds)
+        Assert.Equal({1, 2, 0, 1}, kinds)
+        Assert.Equal(norteRex.XRechnung.XRErrCode.ErrorNone, after)
         Assert.False(read)
         Assert.False(shown)
         Assert.All(codes, Sub(e) Assert.Equal(norteRex.XRechnung.XRErrCode.ErrorXRReadWrongFormat, e))
@@ -89,7 +91,7 @@ Public Class ReadTests
     End Sub
 
     ' Unprefixed UBL credit note with a second TaxTotal in the tax currency, a TaxExchangeRate
-    ' and a hex character reference: rules 1, 2, 4 and 5 of issue 6.
+    ' and a hex character reference (then a dropped one at the end): rules 1, 2, 4 and 5 of issue 6.
     <Fact>
     Public Sub UnprefixedCreditNoteWithTaxCurrencyIsReadAndShown()
         Dim f = Path.Combine(Dir, "gs.xml")
@@ -99,7 +101,7 @@ Public Class ReadTests
   <cbc:ID>G-7</cbc:ID>
   <cbc:IssueDate>2024-03-01</cbc:IssueDate>
   <cbc:CreditNoteTypeCode>381</cbc:CreditNoteTypeCode>
-  <cbc:Note>R&#xFC;ckgabe</cbc:Note>
+  <cbc:Note>R&#xFC;ckgabe&#9;</cbc:Note>
   <cbc:DocumentCurrencyCode>EUR</cbc:DocumentCurrencyCode>
   <cbc:TaxCurrencyCode>USD</cbc:TaxCurrencyCode>
   <cbc:BuyerReference>LW-1</cbc:BuyerReference>

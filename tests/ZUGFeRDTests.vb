@@ -120,6 +120,13 @@ Public Class ZUGFeRDTests
         Assert.Contains(seen, Function(s) s.Contains("Extrahieren der XRechnung allerdings nicht unterstützt"))
         Assert.Contains(seen, Function(s) s.Contains("NICHT") AndAlso s.Contains("ErrorLicense"))
         Assert.False(File.Exists(target))
+        ' The invoice found cannot be written to a missing temp folder: not extracted.
+        Dim code As XR.XRErrCode
+        Dialogs.Run(Sub()
+                        Dim x As New XR() With {.TempPath = Path.Combine(Dir, "fehlt")}
+                        x.ExtractXRechnung(zf) : code = x.ErrCode
+                    End Sub)
+        Assert.Equal(XR.XRErrCode.ErrorXRZUGFeRDExtract, code)
     End Sub
 
     <Fact>

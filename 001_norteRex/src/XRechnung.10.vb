@@ -831,14 +831,15 @@ Partial Public Class XRechnung
 
             ' A positive fixed discount without a percentage is taken off each unit and folded
             ' into the unit price. In this branch BaseAmount keeps the undiscounted unit price,
-            ' not a line amount as in the other branch. PricePerUnitNet is reduced in place, so
-            ' the discount comes off whatever that field holds when this runs. Example at 2
-            ' decimals: price 10.00, discount 1.50, quantity 3 gives unit price 8.50 and SumNet
-            ' 25.50.
+            ' not a line amount as in the other branch. PricePerUnitNet is reduced in place; the
+            ' undiscounted price is kept in _PricePerUnitOrg, so a second run does not take the
+            ' discount off again. Example at 2 decimals: price 10.00, discount 1.50, quantity 3
+            ' gives unit price 8.50 and SumNet 25.50.
             If Me._DiscountPercentage = 0.0 And Me._DiscountAmountNet > 0.0 Then
                 '--- Rabatt in Position
-                Me._BaseAmount = Me._PricePerUnitNet
-                Me._PricePerUnitNet = fnRound(Me._PricePerUnitNet - Me._DiscountAmountNet, Me._PosDecimals)
+                If Len(Me._PricePerUnitOrg) = 0 Then Me._PricePerUnitOrg = strD(Me._PricePerUnitNet, Me._PosDecimals)
+                Me._BaseAmount = ValD(Me._PricePerUnitOrg)
+                Me._PricePerUnitNet = fnRound(Me._BaseAmount - Me._DiscountAmountNet, Me._PosDecimals)
                 Me._PricePerUnitGross = CalcBrutto(Me._PricePerUnitNet, Me._TaxPercentage, Me._PosDecimals)
                 ' The magnitude is rounded and the sign is put back afterwards. A credit line with
                 ' quantity -3 therefore gives exactly the negative of the result for quantity 3.
@@ -998,6 +999,7 @@ Partial Public Class XRechnung
             End Get
             Set(ByVal Value As Double)
                 _PricePerUnitNet = Value
+                _PricePerUnitOrg = ""
             End Set
         End Property
         ''' <summary>

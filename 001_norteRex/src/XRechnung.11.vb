@@ -1101,6 +1101,7 @@ tVersionInfoEx.PDFAVersion = 3 And tVersionInfoEx.FXDocName <> Nothing Then
                 End If
 
             Catch ex As Exception
+                bRet = False
             End Try
 
             ' Runs on every path, including swallowed exceptions, so no document stays loaded in

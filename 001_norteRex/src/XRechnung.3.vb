@@ -141,6 +141,9 @@ Partial Public Class XRechnung
                 If CBool(P.SumNet) Then _RechSumme.SumInvPosNet += P.SumNet
             Next
         End If
+        ' The tax groups must be rebuilt before charges and groups are summed, because
+        ' CreateTaxTotal replaces _SteuerPos and the spread entries in _NachlassPos.
+        CreateTaxTotal()
         If Not IsNothing(_NachlassPos) Then
             Anz = _NachlassPos.Count
             For i = 1 To Anz
@@ -156,9 +159,6 @@ Partial Public Class XRechnung
                 End If
             Next
         End If
-        ' The tax groups must be rebuilt before they are summed, because CreateTaxTotal replaces
-        ' _SteuerPos.
-        CreateTaxTotal()
         If Not IsNothing(_SteuerPos) Then
             Anz = _SteuerPos.Count
             For i = 1 To Anz

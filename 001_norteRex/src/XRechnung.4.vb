@@ -565,6 +565,9 @@ Partial Public Class XRechnung
             xBuffer = xmlExtractBlock(xAgreement, IIf(i = 1, "ram:SellerTradeParty", "ram:BuyerTradeParty"), True)
             Dim xParty As New SellerData()
             xParty.CreditorNo = xmlGetValue(xBuffer, "ram:GlobalID", "")
+            ' The writer puts the seller's creditor number, which has no scheme, into the party's
+            ' first element ram:ID, as it does the buyer's own ID.
+            If Left(xBuffer, 7) = "<ram:ID" Then xParty.CreditorNo = xmlGetValue(xBuffer, "ram:ID", "")
             xParty.SellerName = xmlGetValue(xBuffer, "ram:Name", "")
             xParty.TradeAgreement = xmlGetValue(xBuffer, "ram:Description", "")
             xBlock = xmlExtractBlock(xBuffer, "ram:SpecifiedLegalOrganization", True)

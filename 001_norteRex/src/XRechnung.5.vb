@@ -92,7 +92,7 @@ Partial Public Class XRechnung
             strXML = strXML & AddSpace(4) & "<ram:AssociatedDocumentLineDocument>" & AddCrLf()
             ' LineID is the item's position in the collection, so reordering the collection
             ' renumbers the lines.
-            strXML = strXML & AddXml("ram:LineID", Str(i), 6)
+            strXML = strXML & AddXml("ram:LineID", CStr(i), 6)
             If Len(cPos.ArticleText) > 0 Then
                 strXML = strXML & AddSpace(6) & "<ram:IncludedNote>" & AddCrLf()
                 strXML = strXML & AddXml("ram:Content", xmlSetValue(cPos.ArticleText), 8)
@@ -211,7 +211,7 @@ Partial Public Class XRechnung
 
         '*** Seller ***
         strXML = strXML & AddSpace(4) & "<ram:SellerTradeParty>" & AddCrLf()
-        strXML = strXML & AddXml("ram:GlobalID", xmlSetValue(_RechOwner.CreditorNo), 6)
+        strXML = strXML & AddXml("ram:ID", xmlSetValue(_RechOwner.CreditorNo), 6)
         strXML = strXML & AddXml("ram:Name", xmlSetValue(_RechOwner.SellerName), 6)
         strXML = strXML & AddXml("ram:Description", xmlSetValue(_RechOwner.TradeAgreement), 6)
         If Len(_RechOwner.TradeNo) > 0 Or Len(_RechOwner.TradeName) > 0 Then

@@ -476,7 +476,7 @@ Partial Public Class XRechnung
             IC = _RechPos(I)
             '
             xml = xml & "<cac:" & sCreditNote & "Line>" & AddCrLf()
-            xml = xml & AddXml("cbc:ID", Str(I), 2, True, "")
+            xml = xml & AddXml("cbc:ID", CStr(I), 2, True, "")
             xml = xml & AddXml("cbc:Note", xmlSetValue(IC.ArticleText, 0), 2, True, "")
             ' The quantity element name follows the root, CreditedQuantity for credit notes and
             ' InvoicedQuantity otherwise.

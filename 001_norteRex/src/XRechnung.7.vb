@@ -485,6 +485,7 @@ Partial Public Class XRechnung
     Dim xml As String = ""
     Dim result As Integer = 0
 
+    _ErrCode = XRErrCode.ErrorNone
     ' A missing file returns 0 and sets the read error.
     If Not File.Exists(Filename) Then
       _ErrCode = XRErrCode.ErrorXRReadError

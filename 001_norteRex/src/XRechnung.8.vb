@@ -65,14 +65,14 @@ Partial Public Class XRechnung
                     End Select
                     ' An empty attachment path defaults to the folder of HtmlFilename, including
                     ' its trailing backslash. For example, "C:\out\inv.html" gives "C:\out\". If
-                    ' HtmlFilename has no backslash, InStrRev returns 0 and the path becomes empty
-                    ' here, then a single backslash below.
+                    ' HtmlFilename has no backslash, InStrRev returns 0 and the path stays empty,
+                    ' so attachments go to the current folder beside the HTML file.
                     If Len(AttachmentPath) = 0 Then
                         AttachmentPath = Left(HtmlFilename, InStrRev(HtmlFilename, "\"))
                     End If
-                    ' This guarantees a trailing backslash, so the readers can append a file name
-                    ' directly.
-                    If Right(AttachmentPath, 1) <> "\" Then
+                    ' This guarantees a trailing backslash on a non-empty path, so the readers can
+                    ' append a file name directly.
+                    If Len(AttachmentPath) > 0 And Right(AttachmentPath, 1) <> "\" Then
                         AttachmentPath = AttachmentPath + "\"
                     End If
                     Select Case Rech

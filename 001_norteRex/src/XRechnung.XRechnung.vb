@@ -5,7 +5,7 @@ Partial Public Class XRechnung
 #Region "  I n t e r n   -   D e f i n i t i o n e n   "
 
   ' I n t e r n   -   D e f i n i t i o n e n 
-  Private _MaxAttachSize As Integer = 2028      ' max. Attachment size = 2 MB
+  Private _MaxAttachSize As Integer = 2048      ' max. Attachment size = 2 MB
 
   ''' <summary>
   ''' Error code of the last operation; GetErrorText turns it into German text.

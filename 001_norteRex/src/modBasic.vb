@@ -46,6 +46,8 @@ Module modBasic
                             sText = ReplaceString(sText, s, Chr(j))
                         Else
                             sText = ReplaceString(sText, s, "")
+                            ' Nothing took the reference's place, so the search goes on at i.
+                            i = i - 1
                         End If
                     End If
                 End If
