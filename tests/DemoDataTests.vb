@@ -60,7 +60,7 @@ Public Class DemoDataTests
     <Fact>
     Public Sub SaveThenLoadDataFile_EveryFieldComesBack_TwoLineFileGivesFormatMessage()
         Dim saved As String() = Nothing, loaded As String() = Nothing
-        Fresh("data", "d45.dat")
+        Fresh("data", "d45.dat") : Fresh("data", "10056-24.dat") : File.Delete("10056-24.dat")
         File.WriteAllText(Fresh("data", "zwei.dat"), "nur" & vbCrLf & "zwei Zeilen")
         WithForm(Sub(f)
                      f.txtCustomer_1.Text = "Test & Partner"
@@ -74,6 +74,8 @@ Public Class DemoDataTests
                      f.cmdAttach_0.Tag = "C:\Belege\lieferschein.pdf" : f.txtAnlage_0.Text = "lieferschein.pdf" : f.txtAnlageText_0.Text = "Lieferschein"
                      f.chkZW_1.Checked = True : f.txtZahlung_8.Text = "DE02120300000000202051" : f.txtZahlung_7.Text = "BYLADEM1001"
                      f.txtSumme_3.Text = "229,00"
+                     f.cmdAttach_0.PerformClick()                    ' both dialogs cancelled over a proposed name
+                     f.Button2.PerformClick()
                      f.Button5.PerformClick()
                      saved = Fields(f)
                      f.Button2.PerformClick()                        ' Daten speichern
@@ -83,8 +85,10 @@ Public Class DemoDataTests
                          loaded = Fields(g)
                          g.Button3.PerformClick()                    ' a file not in the format
                      End Using
-                 End Sub, "d45.dat", "d45.dat", "zwei.dat", "OK")
+                 End Sub, "", "", "d45.dat", "d45.dat", "zwei.dat", "OK")
         Assert.Contains("txtCustomer_1=Test & Partner", saved)
+        Assert.Contains("cmdAttach_0=C:\Belege\lieferschein.pdf", saved)
+        Assert.False(File.Exists(Path.Combine(Folder("data"), "10056-24.dat")) OrElse File.Exists("10056-24.dat"))
         Assert.Equal(saved, loaded)
         Assert.Contains(Dialogs.Seen, Function(s) s.Contains("nicht erkennbares Datenformat"))
     End Sub

@@ -63,7 +63,7 @@ Module Module1
             .Filter = sFilter  'Filter : Text (*.txt)|*.txt|All files (*.*)|*.*
             .FilterIndex = 1
 
-            If .ShowDialog Then
+            If .ShowDialog = DialogResult.OK Then
                 Return Replace(.FileName, "/", "\") ' Mono: Pfad mit "\" wie unter Windows
             Else
                 Return ""
@@ -93,7 +93,7 @@ Module Module1
             .FilterIndex = 1
             .OverwritePrompt = True
 
-            If .ShowDialog Then
+            If .ShowDialog = DialogResult.OK Then
                 Return Replace(.FileName, "/", "\") ' Mono: Pfad mit "\" wie unter Windows
             Else
                 Return ""

@@ -61,7 +61,7 @@ Partial Public Class frmXRCreate
 
         With CType(sender, TextBox)
             ' "*" is a placeholder, not a number, so it is never passed to FormatValue.
-            If .Text <> "*" Then .Text = FormatValue(.Text, 3, False, True, True)
+            If .Text <> "*" Then .Text = FormatValue(.Text, 2, False, True, True)
         End With
 
     End Sub
