@@ -1,5 +1,5 @@
 ' Stand-in for the commercial DynaPDF library (native DLL plus VB wrapper), written from its
-' callers (CConvToPDFA in XRechnung.11.vb), not from the maker's API. Only the members those
+' callers (CConvToPDFA in XRechnung.Types.vb), not from the maker's API. Only the members those
 ' callers use exist; the PDF work is handed to PDFsharp (NuGet, MIT). No fonts are needed:
 ' pages are imported as they are, so PDFsharp needs no font resolver under Mono.
 Imports System.IO
