@@ -1157,8 +1157,7 @@ tVersionInfoEx.PDFAVersion = 3 And tVersionInfoEx.FXDocName <> Nothing Then
 
             m_PDF.SetDocInfo(TDocumentInfo.diAuthor, sAuthor)
 
-            ' Adds coCheckImages and coRepairDamagedImages to the defaults.
-            lChkOpt = lChkOpt Or 8388608 Or 33554432
+            lChkOpt = lChkOpt Or TCheckOptions.coCheckImages Or TCheckOptions.coRepairDamagedImages
 
             m_PDF.SetImportFlags(CType(&H9FFFFFFE, TImportFlags))
 
