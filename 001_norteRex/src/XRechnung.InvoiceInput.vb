@@ -7,7 +7,6 @@ Partial Public Class XRechnung
     Implements IDisposable
 
     Public Function ReadFile(Filename As String) As Boolean
-        Dim result As Boolean
         Dim success As Boolean = False
         Dim xmlText As String
         Dim rootName As String = "Invoice"
@@ -16,7 +15,6 @@ Partial Public Class XRechnung
         ' message and carries on, and reading requires the pro edition.
         If NoLicense Then
             _ErrCode = XRErrCode.ErrorLicense
-            result = False
         Else
             If IsDemoVersion Then
                 ShowLicenseMsg()
@@ -35,15 +33,14 @@ Partial Public Class XRechnung
                     Dim xmlKind As Integer = IsValidXRechnung(xmlText)
                     If xmlKind = 0 Then _ErrCode = XRErrCode.ErrorXRReadWrongFormat
                     If xmlKind > 0 Then
-                        ' IsValidXRechnung returns 0 or less for unrecognised content; 1 selects
-                        ' UBL and any higher value selects CII.
-                        Dim formatIndex As Integer = xmlKind - 1
+                        ' IsValidXRechnung returns 0 for unrecognised content; 1 selects UBL and
+                        ' any higher value selects CII.
                         ' Only UBL distinguishes credit notes by root element, with or without the
                         ' ubl prefix; everything else is read with the "Invoice" root.
-                        If formatIndex = 0 AndAlso (modBasic.FindString(xmlText, "<ubl:CreditNote ", 1, True) > 0 Or modBasic.FindString(xmlText, "<CreditNote ", 1, True) > 0) Then
+                        If xmlKind = 1 AndAlso (modBasic.FindString(xmlText, "<ubl:CreditNote ", 1, True) > 0 Or modBasic.FindString(xmlText, "<CreditNote ", 1, True) > 0) Then
                             rootName = "CreditNote"
                         End If
-                        If formatIndex = 0 Then
+                        If xmlKind = 1 Then
                             success = ReadXml_UBL(xmlText, rootName, False, "")
                         Else
                             success = ReadXml_CII(xmlText, rootName, False, "")
@@ -55,13 +52,11 @@ Partial Public Class XRechnung
                     _ErrCode = XRErrCode.ErrorXRReadIOError
                 End Try
             End If
-            result = success
         End If
-        Return result
+        Return success
     End Function
 
     Public Function CreateFile(Filename As String) As Boolean
-        Dim result As Boolean
         Dim success As Boolean = False
         Dim xmlText As String = ""
         _ErrCode = XRErrCode.ErrorNone
@@ -69,7 +64,6 @@ Partial Public Class XRechnung
         _XMLData = Nothing
         If NoLicense Then
             _ErrCode = XRErrCode.ErrorLicense
-            result = False
         Else
             If IsDemoVersion Then
                 ShowLicenseMsg()
@@ -139,20 +133,17 @@ Partial Public Class XRechnung
                     End If
                 End If
             End If
-            result = success
         End If
-        Return result
+        Return success
     End Function
 
     Public Function SetInvoiceData(Data As InvoiceData) As Boolean
-        Dim result As Boolean
         With Data
             ' The record is unpacked and rebuilt, so the caller's instance is never stored and its
             ' own ErrCode or IsValid are not used. CBool is needed because the other overload
             ' returns Object.
-            result = CBool(SetInvoiceData(.InvNo, .InvDate, .InvType, .CurrencyCode, .OrderNo, .DeliveryDate, .PaymentDate, .BillingDateFrom, .BillingDateTo, .BuyerReference, .ProjectNo, .ContractNo, .SalesOrderID, .Memo, .PrevInvNo, .PrevInvDate))
+            Return CBool(SetInvoiceData(.InvNo, .InvDate, .InvType, .CurrencyCode, .OrderNo, .DeliveryDate, .PaymentDate, .BillingDateFrom, .BillingDateTo, .BuyerReference, .ProjectNo, .ContractNo, .SalesOrderID, .Memo, .PrevInvNo, .PrevInvDate))
         End With
-        Return result
     End Function
 
     Public Function SetInvoiceData(InvNo As String, InvDate As String, Optional InvType As XRInvoiceType = XRInvoiceType.Rechnung, Optional CurrencyCode As String = "EUR", Optional OrderNo As String = "", Optional DeliveryDate As String = "", Optional PaymentDate As String = "", Optional BillingDateFrom As String = "", Optional BillingDateTo As String = "", Optional BuyerReference As String = "", Optional ProjectNo As String = "", Optional ContractNo As String = "", Optional SalesOrderID As String = "", Optional Memo As String = "", Optional PrevInvNo As String = "", Optional PrevInvDate As String = "") As Object
@@ -167,11 +158,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function SetSellerData(Data As SellerData) As Boolean
-        Dim result As Boolean
         With Data
-            result = SetSellerData(.SellerName, .TradeName, .CreditorNo, .TradeNo, .VATRegistrationID, .TaxRegistrationNo, .TradeAgreement, .SellerEMail, .PostalLine1, .PostalLine2, .PostalLine3, .PostalZipCode, .PostalCity, .PostalCountryCode, .ContactName, .ContactEMail, .ContactPhone)
+            Return SetSellerData(.SellerName, .TradeName, .CreditorNo, .TradeNo, .VATRegistrationID, .TaxRegistrationNo, .TradeAgreement, .SellerEMail, .PostalLine1, .PostalLine2, .PostalLine3, .PostalZipCode, .PostalCity, .PostalCountryCode, .ContactName, .ContactEMail, .ContactPhone)
         End With
-        Return result
     End Function
 
     Public Function SetSellerData(SellerName As String, Optional TradeName As String = "", Optional CreditorNo As String = "", Optional TradeNo As String = "", Optional VATRegistrationID As String = "", Optional TaxRegistrationNo As String = "", Optional TradeAgreement As String = "", Optional SellerEMail As String = "", Optional PostalLine1 As String = "", Optional PostalLine2 As String = "", Optional PostalLine3 As String = "", Optional PostalZipCode As String = "", Optional PostalCity As String = "", Optional PostalCountryCode As String = "", Optional ContactName As String = "", Optional ContactEMail As String = "", Optional ContactPhone As String = "") As Boolean
@@ -197,11 +186,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function SetCustomerData(Data As CustomerData) As Boolean
-        Dim result As Boolean
         With Data
-            result = SetCustomerData(.CustomerName, .TradeName, .DebitorNo, .TradeNo, .VATRegistrationID, .CustomerEMail, .PostalLine1, .PostalLine2, .PostalLine3, .PostalZipCode, .PostalCity, .PostalCountryCode, .ContactName, .ContactEMail, .ContactPhone)
+            Return SetCustomerData(.CustomerName, .TradeName, .DebitorNo, .TradeNo, .VATRegistrationID, .CustomerEMail, .PostalLine1, .PostalLine2, .PostalLine3, .PostalZipCode, .PostalCity, .PostalCountryCode, .ContactName, .ContactEMail, .ContactPhone)
         End With
-        Return result
     End Function
 
     Public Function SetCustomerData(CustomerName As String, Optional TradeName As String = "", Optional DebitorNo As String = "", Optional TradeNo As String = "", Optional VATRegistrationID As String = "", Optional CustomerEMail As String = "", Optional PostalLine1 As String = "", Optional PostalLine2 As String = "", Optional PostalLine3 As String = "", Optional PostalZipCode As String = "", Optional PostalCity As String = "", Optional PostalCountryCode As String = "", Optional ContactName As String = "", Optional ContactEMail As String = "", Optional ContactPhone As String = "") As Boolean
@@ -213,11 +200,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function SetDeliveryData(Data As DeliveryData) As Boolean
-        Dim result As Boolean
         With Data
-            result = SetDeliveryData(.RecipientName, .PostalLine1, .PostalLine2, .PostalZipCode, .PostalCity, .PostalCountryCode, .DeliveryLocation)
+            Return SetDeliveryData(.RecipientName, .PostalLine1, .PostalLine2, .PostalZipCode, .PostalCity, .PostalCountryCode, .DeliveryLocation)
         End With
-        Return result
     End Function
 
     Public Function SetDeliveryData(RecipientName As String, Optional PostalLine1 As String = "", Optional PostalLine2 As String = "", Optional PostalZipCode As String = "", Optional PostalCity As String = "", Optional PostalCountryCode As String = "", Optional DeliveryLocation As String = "") As Boolean
@@ -228,11 +213,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function SetPaymentData(Data As PaymentData) As Boolean
-        Dim result As Boolean
         With Data
-            result = SetPaymentData(.Code, .AccountName, .IBAN, .BIC, .UsageDescr, .PaymentTerm, .MandateRef, .CdtrId, .CardAccountNo, .CardAccountName)
+            Return SetPaymentData(.Code, .AccountName, .IBAN, .BIC, .UsageDescr, .PaymentTerm, .MandateRef, .CdtrId, .CardAccountNo, .CardAccountName)
         End With
-        Return result
     End Function
 
     Public Function SetPaymentData(Code As String, Optional AccountName As String = "", Optional IBAN As String = "", Optional BIC As String = "", Optional UsageDescr As String = "", Optional PaymentTerm As String = "", Optional MandateRef As String = "", Optional CdtrId As String = "", Optional CardAccountNo As String = "", Optional CardAccountName As String = "") As Boolean
@@ -243,11 +226,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function AddPosition(Data As InvoicePos) As Boolean
-        Dim result As Boolean
         With Data
-            result = AddPosition(.ArticleName, .ArticleNo, .ArticlePos, .ArticleDescr, .ArticleText, .Quantity, .UnitCode, .PricePerUnitNet, .PricePerUnitGross, .TaxCategoryCode, .TaxPercentage, .DateFrom, .DateTo, .DiscountPercentage, .DiscountAmountNet, .DiscountAmountGross, .DiscountReason, .ItemStdID, .ItemStdIDScheme, .ItemBuyersID, .ItemClassID, .ItemClassIDScheme, .ItemOriginCountry)
+            Return AddPosition(.ArticleName, .ArticleNo, .ArticlePos, .ArticleDescr, .ArticleText, .Quantity, .UnitCode, .PricePerUnitNet, .PricePerUnitGross, .TaxCategoryCode, .TaxPercentage, .DateFrom, .DateTo, .DiscountPercentage, .DiscountAmountNet, .DiscountAmountGross, .DiscountReason, .ItemStdID, .ItemStdIDScheme, .ItemBuyersID, .ItemClassID, .ItemClassIDScheme, .ItemOriginCountry)
         End With
-        Return result
     End Function
 
     Public Function AddPosition(ArticleName As String, Optional ArticleNo As String = "", Optional ArticlePos As String = "", Optional ArticleDescr As String = "", Optional ArticleText As String = "", Optional Quantity As Double = 0, Optional UnitCode As String = "", Optional PricePerUnitNet As Double = 0, Optional PricePerUnitGross As Double = 0, Optional TaxCategoryCode As String = "", Optional TaxPercentage As Double = 0, Optional DateFrom As String = "", Optional DateTo As String = "", Optional DiscountPercentage As Double = 0, Optional DiscountAmountNet As Double = 0, Optional DiscountAmountGross As Double = 0, Optional DiscountReason As String = "", Optional ItemStdID As String = "", Optional ItemStdIDScheme As String = "", Optional ItemBuyersID As String = "", Optional ItemClassID As String = "", Optional ItemClassIDScheme As String = "", Optional ItemOriginCountry As String = "") As Boolean
@@ -277,11 +258,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function AddCharge(Data As ChargeAllowance) As Boolean
-        Dim result As Boolean
         With Data
-            result = AddCharge(.Indicator, .Percentage, .BaseNet, .BaseGross, .AmountNet, .AmountGross, .ReasonText, .TaxCategoryCode, .TaxPercentage)
+            Return AddCharge(.Indicator, .Percentage, .BaseNet, .BaseGross, .AmountNet, .AmountGross, .ReasonText, .TaxCategoryCode, .TaxPercentage)
         End With
-        Return result
     End Function
 
     ''' <summary>
@@ -303,11 +282,9 @@ Partial Public Class XRechnung
     End Function
 
     Public Function AddAttachment(Data As Attachment) As Boolean
-        Dim result As Boolean
         With Data
-            result = AddAttachment(.Filename, .ID, .Description, .ExternalURL)
+            Return AddAttachment(.Filename, .ID, .Description, .ExternalURL)
         End With
-        Return result
     End Function
 
     Public Function AddAttachment(Optional Filename As String = "", Optional ID As String = "", Optional Description As String = "", Optional ExternalURL As String = "") As Boolean

@@ -277,7 +277,7 @@ Partial Public Class XRechnung
     Catch ex As Exception
 
       _ErrCode = XRErrCode.ErrorUnknown
-      _ErrText = ex.Message.ToString()
+      _ErrText = ex.Message
 
     End Try
 
@@ -353,7 +353,7 @@ Partial Public Class XRechnung
     Catch ex As Exception
 
       _ErrCode = XRErrCode.ErrorUnknown
-      _ErrText = ex.Message.ToString()
+      _ErrText = ex.Message
 
     End Try
 

@@ -251,7 +251,7 @@ Partial Public Class XRechnung
         For i = 1 To xRechPos.Count
             ' The list index is zero-based. The loop counter runs from 1 so it can double as the
             ' displayed position number.
-            Dim p As InvoicePos = CType(xRechPos.Item(i - 1), InvoicePos)
+            Dim p As InvoicePos = xRechPos.Item(i - 1)
             If p.Quantity <> 0 And p.DiscountPercentage = 0 And p.DiscountAmountNet <> 0 And p.BaseAmount <> 0 Then
                 SumIncluded = 1
                 Exit For
@@ -272,7 +272,7 @@ Partial Public Class XRechnung
             htmlPage = htmlPage & AddHtml("</tr>")
 
             For i = 1 To xRechPos.Count
-                Dim p As InvoicePos = CType(xRechPos.Item(i - 1), InvoicePos)
+                Dim p As InvoicePos = xRechPos.Item(i - 1)
                 htmlPage = htmlPage & AddHtml("<tr>")
                 ' Str gives a leading space for non-negative numbers, for example " 1".
                 htmlPage = htmlPage & AddHtml("<td width='40px' style='padding-left:5px;'>" & Str(i) & "</td>")
@@ -345,7 +345,7 @@ Partial Public Class XRechnung
             htmlPage = htmlPage & AddHtml("</tr>")
 
             For i = 1 To xRechPos.Count
-                Dim p As InvoicePos = CType(xRechPos.Item(i - 1), InvoicePos)
+                Dim p As InvoicePos = xRechPos.Item(i - 1)
                 htmlPage = htmlPage & AddHtml("<tr>")
                 htmlPage = htmlPage & AddHtml("<td width='40px' style='padding-left:5px;'>" & Str(i) & "</td>")
                 html = EncodeHtml(p.ArticleName)
@@ -468,7 +468,7 @@ Partial Public Class XRechnung
                     ' space after each row.
                     html = ""
                     For k = 1 To xNachlassPos.Count
-                        Dim c As ChargeAllowance = CType(xNachlassPos(k - 1), ChargeAllowance)
+                        Dim c As ChargeAllowance = xNachlassPos(k - 1)
                         If (i = 1 And c.Indicator = False) Or (i = 2 And c.Indicator = True) Then
                             If i = 1 Then
                                 If Len(html) = 0 Then html = "Nachlass"
@@ -498,7 +498,7 @@ Partial Public Class XRechnung
         htmlPage = htmlPage & AddHtml("  <p style='margin-top:15px;margin-bottom:5px;'><b>Aufschlüsselung der Umsatzsteuer</b></p>")
         htmlPage = htmlPage & AddHtml("  <div class='row'>")
         For i = 1 To xSteuerPos.Count
-            Dim p As TaxPos = CType(xSteuerPos.Item(i - 1), TaxPos)
+            Dim p As TaxPos = xSteuerPos.Item(i - 1)
             ' A tax category with a zero net sum is hidden, unless it is the only entry. A single
             ' category therefore always produces one box.
             If p.SumNet <> 0 Or xSteuerPos.Count = 1 Then
@@ -512,7 +512,7 @@ Partial Public Class XRechnung
 
         html = ""
         For i = 1 To xSteuerPos.Count
-            Dim p As TaxPos = CType(xSteuerPos.Item(i - 1), TaxPos)
+            Dim p As TaxPos = xSteuerPos.Item(i - 1)
             ' Exemption reasons are collected only for categories other than "S" and "Z", and only
             ' when they have reason text. They are joined with line breaks, and the section
             ' appears only if at least one was found.
@@ -589,7 +589,7 @@ Partial Public Class XRechnung
         End If
 
         For i = 1 To xZahlung.Count
-            Dim p As PaymentTerm = CType(xZahlung.Item(i - 1), PaymentTerm)
+            Dim p As PaymentTerm = xZahlung.Item(i - 1)
             If Len(p.Description) > 0 Then
                 ' The description is HTML-encoded before DecodeSkonto receives it, together with
                 ' the payable total and currency. Its result is inserted as returned.
@@ -609,7 +609,7 @@ Partial Public Class XRechnung
                 htmlPage = htmlPage & AddHtml("<div class='medium' style='clear:both'>")
                 htmlPage = htmlPage & AddHtml("<p style='margin-top:15px; margin-bottom:5px;'><b>Rechnungsbegründende Anlagen</b><br />")
                 For i = 1 To xAnlagen.Count
-                    Dim p As Attachment = CType(xAnlagen.Item(i - 1), Attachment)
+                    Dim p As Attachment = xAnlagen.Item(i - 1)
                     htmlPage = htmlPage & AddHtml("<div style='margin-bottom:8px;'>")
                     htmlPage = htmlPage & AddHtml("<table border='0' cellpadding='0' cellspacing='0' style='line-height:1.2em'>")
                     htmlPage = htmlPage & AddHtml("<tr><td width='150px' valign='top'>Kennung:</td><td>" & EncodeHtml(p.ID) & "</td></tr>")

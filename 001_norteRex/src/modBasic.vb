@@ -143,7 +143,6 @@ Module modBasic
     Public Function xmlExtractBlock(sXml As String, sXmlTag As String, Optional OnlyInnerBody As Boolean = True) As String
         Dim Pos As Integer
         Dim sStartTag As String
-        Dim sEndTag As String
         Dim sRet As String = ""
 
         ' The search ignores case. The "<Tag " form finds start tags with attributes without
