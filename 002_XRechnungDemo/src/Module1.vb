@@ -148,8 +148,8 @@ Module Module1
         Dim i As Long
 
         For i = 1 To Len(badChars)
-            If InStr(sFile, Mid(badChars, CInt(i), 1), CompareMethod.Binary) > 0 Then
-                sFile = Replace(sFile, Mid(badChars, CInt(i), 1), "_")
+            If InStr(sFile, Mid(badChars, i, 1), CompareMethod.Binary) > 0 Then
+                sFile = Replace(sFile, Mid(badChars, i, 1), "_")
             End If
         Next i
 
